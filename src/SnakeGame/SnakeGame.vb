@@ -311,7 +311,7 @@ Public Class SnakeGame
             Me.Text = "Punkte: " & Punktzahl & " Shift = Weiter"
         End If
         'CONTINUE
-        If e.KeyValue = 16 And paused Then 'Shift
+        If e.KeyCode = Keys.ShiftKey And paused Then 'Shift
             paused = False
             lblPaused.Visible = False
             tmrSnakebewegt.Enabled = True
