@@ -68,20 +68,18 @@ namespace SnakeGame
             else
             {
                 // 简单模式逻辑
+                // The queued turn is taken first, so the cell checked is the one the head enters.
+                snake.ProcessDirectionQueue();
                 // 检查下一个位置是否安全（不会撞墙或撞到自己）
                 Point nextPosition = snake.GetNextHeadPosition();
                 bool wouldHitWall = nextPosition.X < 0 || nextPosition.X >= GameSettings.BoardWidth ||
                                     nextPosition.Y < 0 || nextPosition.Y >= GameSettings.BoardHeight;
                 bool wouldHitSelf = snake.WouldHitSelf(nextPosition);
 
-                // 如果当前方向后的位置不安全，只处理方向队列，蛇原地等待
-                if (wouldHitWall || wouldHitSelf)
+                // 如果下一个位置不安全，蛇原地等待
+                if (!wouldHitWall && !wouldHitSelf)
                 {
-                    snake.ProcessDirectionQueue();
-                }
-                else
-                {
-                    snake.Move();
+                    snake.MoveWithoutDirectionUpdate();
                 }
             }
 

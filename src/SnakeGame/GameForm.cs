@@ -111,7 +111,7 @@ namespace SnakeGame
                 Text = "✕",
                 Size = new Size(25, 25),
                 Location = new System.Drawing.Point(ClientSize.Width - 30, 5),
-                Font = new Font("Arial", 14, FontStyle.Bold),
+                Font = new Font("Arial", 12, FontStyle.Bold),
                 ForeColor = Color.White,
                 BackColor = Color.FromArgb(40, 40, 40),  // 与窗口背景一致
                 FlatStyle = FlatStyle.Flat,
