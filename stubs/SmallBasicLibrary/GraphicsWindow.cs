@@ -132,13 +132,11 @@ namespace Microsoft.SmallBasic.Library
 
         public static Primitive Height
         {
-            get => On(canvas => canvas.ClientSize.Height);
             set => Redraw(canvas => canvas.ClientSize = new Size(canvas.ClientSize.Width, (int)value.Number));
         }
 
         public static Primitive Title
         {
-            get => On(canvas => canvas.Text);
             set => Redraw(canvas => canvas.Text = value.ToString());
         }
 
@@ -173,7 +171,7 @@ namespace Microsoft.SmallBasic.Library
                 Height = (float)height.Number,
                 Brush = GraphicsWindow.ToColor(GraphicsWindow.BrushColor),
                 Pen = GraphicsWindow.ToColor(GraphicsWindow.PenColor),
-                Font = GraphicsWindow.CurrentFont,
+                Font = text == null ? null : GraphicsWindow.CurrentFont,
                 Text = text,
                 Image = image,
             };
@@ -204,10 +202,6 @@ namespace Microsoft.SmallBasic.Library
             {
                 shape.X = (float)x.Number;
                 shape.Y = (float)y.Number;
-            }
-            else if (canvas.Controls[shapeName.ToString()] is Control control)
-            {
-                control.Location = new Point((int)x.Number, (int)y.Number);
             }
         });
 

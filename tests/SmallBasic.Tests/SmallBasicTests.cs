@@ -95,7 +95,7 @@ namespace SmallBasic.Tests
             Assert.Equal(180, HeadX());
             Stop(main);
 
-            Assert.Equal("SNAKE GAMES !!", GraphicsWindow.Title.ToString());
+            Assert.Equal("SNAKE GAMES !!", GraphicsWindow.On(canvas => canvas.Text));
             Assert.Equal(new Size(450, 500), GraphicsWindow.On(canvas => canvas.ClientSize));
             Assert.Equal("Score: ", Find(Get("scorelabel")).Text);
             Assert.Equal("(now  with  cool  music!)", Find(Get("update")).Text);
