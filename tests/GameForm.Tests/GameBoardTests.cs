@@ -15,14 +15,16 @@ namespace GameForm.Tests
             }
         }
 
-        // Eats twice along row 10, so the snake is five long with its head at (12,10).
-        private static GameBoard FiveLong(bool easy)
+        // Eats the given number of times along row 10, each meal one cell longer, then parks the food
+        // in a corner off the snake's way.
+        private static GameBoard Fed(int meals, bool easy = false)
         {
             var board = new GameBoard { EasyMode = easy };
-            Peek.PutFood(board, 11, 10);
-            board.Update();
-            Peek.PutFood(board, 12, 10);
-            board.Update();
+            for (int x = 11; x < 11 + meals; x++)
+            {
+                Peek.PutFood(board, x, 10);
+                board.Update();
+            }
             Peek.PutFood(board, 0, 19);
             return board;
         }
@@ -59,14 +61,11 @@ namespace GameForm.Tests
         [Fact]
         public void SelfCollision_EndsTheGame_ButTheCellTheTailLeavesIsFree()
         {
-            var four = new GameBoard();
-            Peek.PutFood(four, 11, 10);
-            four.Update();
-            Peek.PutFood(four, 0, 19);
+            var four = Fed(1);
             Steer(four, Direction.Up, Direction.Left, Direction.Down);
             Assert.False(four.IsGameOver);
 
-            var five = FiveLong(false);
+            var five = Fed(2);
             Steer(five, Direction.Up, Direction.Left, Direction.Down);
             Assert.True(five.IsGameOver);
             Assert.Equal(20, five.HighScore);
@@ -75,7 +74,7 @@ namespace GameForm.Tests
         [Fact]
         public void EasyMode_WaitsBeforeItsBody_AndBeforeATurnIntoTheWall()
         {
-            var board = FiveLong(true);
+            var board = Fed(2, easy: true);
             Steer(board, Direction.Up, Direction.Left, Direction.Down);
             Assert.False(board.IsGameOver);
             Assert.Equal(new Point(11, 9), Peek.SnakeOf(board).Head);
@@ -94,10 +93,7 @@ namespace GameForm.Tests
         [Fact]
         public void HighScore_ComesAtGameOver_AndOutlastsRestartAndALowerGame()
         {
-            var board = new GameBoard();
-            Peek.PutFood(board, 11, 10);
-            board.Update();
-            Peek.PutFood(board, 0, 19);
+            var board = Fed(1);
             Assert.Equal(0, board.HighScore);
             while (!board.IsGameOver) board.Update();
             Assert.Equal(10, board.HighScore);

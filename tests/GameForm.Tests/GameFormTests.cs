@@ -71,6 +71,17 @@ namespace GameForm.Tests
             Peek.PutFood(Board, 0, 0);
         }
 
+        // Eats the given number of times straight ahead on row 10, then parks the food again.
+        private void EatAhead(int meals)
+        {
+            for (int i = 0; i < meals; i++)
+            {
+                Peek.PutFood(Board, Head.X + 1, 10);
+                Tick();
+            }
+            Peek.PutFood(Board, 0, 0);
+        }
+
         private void TickUntilOver()
         {
             for (int i = 0; i < 30 && Timer.Enabled; i++) Tick();
@@ -131,9 +142,7 @@ namespace GameForm.Tests
         public void Wall_EndsTheGame_AndHighScoreTakesTheScore_ThenSpaceRestarts()
         {
             Start();
-            Peek.PutFood(Board, 11, 10);
-            Tick();
-            Peek.PutFood(Board, 0, 0);
+            EatAhead(1);
             TickUntilOver();
             Assert.True(Board.IsGameOver);
             Assert.Equal(20, Head.X);
@@ -153,11 +162,7 @@ namespace GameForm.Tests
         public void RestartButton_AfterHittingTheBody_StartsAnew()
         {
             Start();
-            Peek.PutFood(Board, 11, 10);
-            Tick();
-            Peek.PutFood(Board, 12, 10);
-            Tick();
-            Peek.PutFood(Board, 0, 0);
+            EatAhead(2);
             form.Arrow(Keys.Up);
             Tick();
             form.Arrow(Keys.Left);
