@@ -8,6 +8,9 @@ Partial Class SnakeGame
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         Try
             If disposing AndAlso components IsNot Nothing Then
+                ' Mono's NotifyIcon does not join components; left to its finalizer after the
+                ' message loop is gone, it throws or hangs the process at exit.
+                nyiSnake.Dispose()
                 components.Dispose()
             End If
         Finally

@@ -152,6 +152,7 @@ Public Class SnakeGameTests
         Next
         Assert.Equal("Punkte: 20 Space = Pause", game.Text)
         Assert.True(game.picCandy.Visible)
+        game.picApple.Location = Point.Empty
         Ahead(game.picCandy, 0, 15)
         Tick()
         Assert.Equal("Punkte: 30 Space = Pause", game.Text)
@@ -220,8 +221,11 @@ Public Class SnakeGameTests
 
     <Fact>
     Public Sub Beenden_Closes()
+        Dim disposed = False
+        AddHandler game.nyiSnake.Disposed, Sub() disposed = True
         game.cmdBeenden.PerformClick()
         Assert.True(game.IsDisposed)
+        Assert.True(disposed)
         Using other As New SnakeGame.SnakeGame()
             other.Show()
             other.BeendenToolStripMenuItem.PerformClick()
