@@ -305,7 +305,7 @@ Partial Class SnakeGame
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.None
         Me.BackColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(192, Byte), Integer), CType(CType(0, Byte), Integer))
-        Me.ClientSize = New System.Drawing.Size(375, 374)
+        Me.ClientSize = New System.Drawing.Size(375, 375)
         Me.Controls.Add(Me.picCandy)
         Me.Controls.Add(Me.lblWand)
         Me.Controls.Add(Me.lblGebissen)

@@ -85,7 +85,7 @@ Public Class SnakeGame
             snakebody(x).Image = My.Resources.snake
             snakebody(x).Width = 15
             snakebody(x).Height = 15
-            snakebody(x).Left = 120 * (15 * x)
+            snakebody(x).Left = 120 - 15 * x
             snakebody(x).Top = 180
             snakebody(x).SizeMode = PictureBoxSizeMode.StretchImage
             snakebody(x).BackColor = Color.Transparent
@@ -110,7 +110,7 @@ Public Class SnakeGame
         Randomize()
         ' Rnd() * 24 rounded by CInt gives a cell 0 to 24. Times 15 that is a pixel 0 to 360, on
         ' the same 15-pixel grid the head moves on. A 15-pixel item at 360 ends at 375, the client
-        ' width.
+        ' width and height.
         Apfely = CInt(Rnd() * 24)
         Apfelx = CInt(Rnd() * 24)
         picApple.Location = New Point(Apfelx * 15, Apfely * 15)
@@ -164,8 +164,16 @@ Public Class SnakeGame
 
     'Bewegt die Snake bei jedem Tick
     Private Sub Snakebewegt()
-        ' This must run before the head moves, so that the first segment takes the head's old
-        ' cell.
+        x = extrabody
+        ' Shifts segments from the tail toward the head, each taking the place of the one in
+        ' front. The loop ends once segment 2 holds segment 1's location, and it never runs if
+        ' they already match.
+        Do Until snakebody(2).Location = snakebody(1).Location
+            snakebody(x).Location = snakebody(x - 1).Location
+            x -= 1
+        Loop
+        ' This must run after the shift and before the head moves, so that the first segment
+        ' takes the head's old cell.
         snakebody(1).Location = picSnake.Location
         If Snakeoben = True Then
             picSnake.Top += -15
@@ -179,24 +187,15 @@ Public Class SnakeGame
         If Snakelinks = True Then
             picSnake.Left += -15
         End If
-        x = extrabody
-        ' Shifts segments from the tail toward the head, each taking the place of the one in
-        ' front. The loop ends once segment 2 holds segment 1's location, and it never runs if
-        ' they already match.
-        Do Until snakebody(2).Location = snakebody(1).Location
-            snakebody(x).Location = snakebody(x - 1).Location
-            x -= 1
-        Loop
         KontrollierApfel()
         KontrollierKaefer()
         KontrollierCandy()
         KontrollierZusammenstoss()
         ' This runs every tick, so the candy stays active only while the score is exactly 20, 60
-        ' or 100. For example, an apple at 19 gives 20 and shows the candy. Eating the candy at 20
-        ' gives 30, which hides it again.
+        ' or 100, and for ten seconds at most. For example, an apple at 19 gives 20 and shows the
+        ' candy. Eating the candy at 20 gives 30, which hides it again.
         Candy()
-        ' Segments added on eating start hidden. They are shown only here, after the shift has
-        ' moved them off their default location.
+        ' Segments added on eating start hidden on the tail's cell and are shown here.
         snakebody(extrabody).Visible = True
     End Sub
     Private Sub KontrollierApfel()
@@ -207,6 +206,7 @@ Public Class SnakeGame
             extrabody += 1
             snakebody(extrabody) = New PictureBox
             snakebody(extrabody).Image = My.Resources.snake
+            snakebody(extrabody).Location = snakebody(extrabody - 1).Location
             snakebody(extrabody).Width = 15
             snakebody(extrabody).Height = 15
             snakebody(extrabody).SizeMode = PictureBoxSizeMode.StretchImage
@@ -222,6 +222,7 @@ Public Class SnakeGame
             extrabody += 1
             snakebody(extrabody) = New PictureBox
             snakebody(extrabody).Image = My.Resources.BugSnake
+            snakebody(extrabody).Location = snakebody(extrabody - 1).Location
             snakebody(extrabody).Width = 15
             snakebody(extrabody).Height = 15
             snakebody(extrabody).SizeMode = PictureBoxSizeMode.StretchImage
@@ -241,10 +242,14 @@ Public Class SnakeGame
     'Beim Punktestand 20, 60 und 100 wird der Candy Spawn getimert 
     Private Sub Candy()
         If Punktzahl = 20 Or Punktzahl = 60 Or Punktzahl = 100 Then
-            tmrCandy.Enabled = True
-            picCandy.Visible = True
-            picCandy.Enabled = True
+            ' Once tmrCandy has counted ten seconds, the candy stays away until the score changes.
+            If ZeitCandy < 10 Then
+                tmrCandy.Enabled = True
+                picCandy.Visible = True
+                picCandy.Enabled = True
+            End If
         Else
+            ZeitCandy = 0
             tmrCandy.Enabled = False
             picCandy.Visible = False
             picCandy.Enabled = False
@@ -264,8 +269,8 @@ Public Class SnakeGame
                 lblGebissen.Visible = True
             End If
         Next
-        ' The head's rectangle must stay inside the client area of 375 by 374. Left 360 is the
-        ' last valid column, and Left 375 ends the game.
+        ' The head's rectangle must stay inside the client area of 375 by 375. Left and Top 360
+        ' are the last valid column and row, and 375 ends the game.
         If picSnake.Left < Me.ClientRectangle.Left Or picSnake.Top < Me.ClientRectangle.Top Or picSnake.Top + picSnake.Height > Me.ClientRectangle.Top + Me.ClientRectangle.Height Or picSnake.Left + picSnake.Width > Me.ClientRectangle.Left + Me.ClientRectangle.Width Then
             tmrSnakebewegt.Enabled = False
             lblEnde.Visible = True
@@ -304,7 +309,7 @@ Public Class SnakeGame
             Snakerechts = False
         End If
         'PAUSE
-        If e.KeyValue = 32 And Not paused Then 'Space
+        If e.KeyValue = 32 And Not paused And tmrSnakebewegt.Enabled Then 'Space
             paused = True
             lblPaused.Visible = True
             tmrSnakebewegt.Enabled = False

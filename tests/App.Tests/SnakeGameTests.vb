@@ -55,9 +55,16 @@ Public Class SnakeGameTests
         item.Location = New Point(game.picSnake.Left + dx, game.picSnake.Top + dy)
     End Sub
 
+    ' The body segments' cells, from the head's neighbour to the tail.
+    Private ReadOnly Property Body As Point()
+        Get
+            Return game.Controls.OfType(Of PictureBox)().Skip(6).Select(Function(p) p.Location).ToArray()
+        End Get
+    End Property
+
     Private ReadOnly Property Segments As Integer
         Get
-            Return game.Controls.OfType(Of PictureBox)().Count() - 6
+            Return Body.Length
         End Get
     End Property
 
@@ -93,6 +100,7 @@ Public Class SnakeGameTests
         Assert.Equal(New Point(120, 180), game.picSnake.Location)
         Tick()
         Assert.Equal(New Point(135, 180), game.picSnake.Location)
+        Assert.Equal({New Point(120, 180), New Point(105, 180), New Point(90, 180)}, Body)
         Assert.Equal("Punkte: 0 Space = Pause", game.Text)
     End Sub
 
@@ -139,10 +147,17 @@ Public Class SnakeGameTests
         Tick()
         Assert.Equal("Punkte: 0 Space = Pause", game.Text)
         Assert.Equal(5, Segments)
+        ' The segment grown on the top left cell does not bite the head that eats there.
+        game.picBug.Location = New Point(360, 360)
+        game.picSnake.Location = New Point(15, 0)
+        Press(Keys.Left)
+        Tick()
+        Assert.Equal("Punkte: 1 Space = Pause", game.Text)
+        Assert.True(game.tmrSnakebewegt.Enabled)
     End Sub
 
     <Fact>
-    Public Sub Candy_ShowsAtTwentyPointsAndGivesTen()
+    Public Sub Candy_ShowsAtTwentyPointsForTenSeconds_AndGivesTen()
         Start("Anna")
         For i = 1 To 20
             If i = 16 Then Press(Keys.Down)
@@ -153,6 +168,19 @@ Public Class SnakeGameTests
         Assert.Equal("Punkte: 20 Space = Pause", game.Text)
         Assert.True(game.picCandy.Visible)
         game.picApple.Location = Point.Empty
+        For i = 1 To 10
+            Raise(game.tmrCandy, "OnTick", EventArgs.Empty)
+        Next
+        Tick()
+        Assert.False(game.picCandy.Visible)
+        ' Back at 20 after a bug and an apple, the candy shows again.
+        Ahead(game.picBug, 0, 15)
+        Tick()
+        game.picBug.Location = Point.Empty
+        Ahead(game.picApple, 0, 15)
+        Tick()
+        game.picApple.Location = Point.Empty
+        Assert.True(game.picCandy.Visible)
         Ahead(game.picCandy, 0, 15)
         Tick()
         Assert.Equal("Punkte: 30 Space = Pause", game.Text)
@@ -168,6 +196,17 @@ Public Class SnakeGameTests
         Assert.Equal(375, game.picSnake.Left)
         Assert.True(game.lblWand.Visible And game.lblEnde.Visible And game.cmdJa.Visible And game.cmdNein.Visible)
         Assert.False(game.lblGebissen.Visible)
+        ' The last row, where items are placed too, lies inside the wall.
+        Using other As New SnakeGame.SnakeGame()
+            other.Show()
+            other.txtNamen.Text = "Bob"
+            other.cmdStart.PerformClick()
+            Raise(other, "OnKeyDown", New KeyEventArgs(Keys.Down))
+            Do While other.tmrSnakebewegt.Enabled
+                Raise(other.tmrSnakebewegt, "OnTick", EventArgs.Empty)
+            Loop
+            Assert.Equal(375, other.picSnake.Top)
+        End Using
     End Sub
 
     <Fact>
