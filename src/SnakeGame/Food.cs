@@ -1,5 +1,6 @@
 using System;
 using System.Drawing;
+using System.Linq;
 
 namespace SnakeGame
 {
@@ -22,6 +23,13 @@ namespace SnakeGame
         // 生成随机食物位置（不与蛇重叠）
         public void Generate(int boardWidth, int boardHeight, Snake snake)
         {
+            // With no free cell left the food goes off the board, where the head never reaches it.
+            if (Enumerable.Range(0, boardWidth * boardHeight)
+                .All(i => snake.IsOnSnake(new Point(i % boardWidth, i / boardWidth))))
+            {
+                Position = new Point(-1, -1);
+                return;
+            }
             do
             {
                 Position = new Point(

@@ -90,8 +90,8 @@ namespace SnakeGame
                 // grows by one cell.
                 snake.Grow();
                 score += GameSettings.ScorePerFood;
-                // Generate retries until it finds a free cell, so it would never return if the
-                // snake filled all 400 cells.
+                // Generate retries until it finds a free cell; once the snake fills all 400 cells
+                // it puts the food off the board.
                 food.Generate(GameSettings.BoardWidth, GameSettings.BoardHeight, snake);
             }
         }

@@ -22,6 +22,7 @@ namespace SnakeGame
         private bool gameStarted = false;  // 新增：标记游戏是否已开始
         private BufferedGraphicsContext bufferedGraphicsContext;
         private BufferedGraphics bufferedGraphics;
+        private Graphics panelGraphics;
         private Label scoreLabel;
         private Label highScoreLabel;
         private Label gameOverLabel;
@@ -215,7 +216,7 @@ namespace SnakeGame
             // The buffer is allocated once at the panel's fixed size; the panel never resizes, so
             // it is not reallocated.
             bufferedGraphics = bufferedGraphicsContext.Allocate(
-                gamePanel.CreateGraphics(),
+                panelGraphics = gamePanel.CreateGraphics(),
                 new Rectangle(0, 0, gamePanel.Width, gamePanel.Height)
             );
 
@@ -451,11 +452,12 @@ namespace SnakeGame
 
         protected override void OnFormClosed(FormClosedEventArgs e)
         {
-            // Buffers and the timer are disposed after the base close handling; the
-            // null-conditional calls tolerate a form that failed during setup.
+            // Buffers, the panel's graphics and the timer are disposed after the base close
+            // handling; the null-conditional calls tolerate a form that failed during setup.
             base.OnFormClosed(e);
             // 释放双缓冲资源
             bufferedGraphics?.Dispose();
+            panelGraphics?.Dispose();
             gameTimer?.Dispose();
         }
     }
