@@ -99,8 +99,8 @@ namespace SnakeGame
             };
             // 添加速度选项
             speedComboBox.Items.AddRange(new object[] { "Low", "Medium", "High" });
-            // Index 1 maps to 150 ms in UpdateGameSpeed, the same value as
-            // GameSettings.InitialSpeed, so the first game runs at the chosen speed.
+            // Index 1 maps to GameSettings.InitialSpeed in UpdateGameSpeed, so the first game runs
+            // at the chosen speed.
             speedComboBox.SelectedIndex = 1; // 默认中等速度
             // 添加选择变化事件
             speedComboBox.SelectedIndexChanged += SpeedComboBox_SelectedIndexChanged;
@@ -378,7 +378,7 @@ namespace SnakeGame
         /// </summary>
         private void UpdateGameSpeed()
         {
-            int baseSpeed = 150; // 默认中等速度
+            int baseSpeed = GameSettings.InitialSpeed; // 默认中等速度
 
             switch (speedComboBox.SelectedIndex)
             {
@@ -386,7 +386,7 @@ namespace SnakeGame
                     baseSpeed = 200;
                     break;
                 case 1: // Medium
-                    baseSpeed = 150;
+                    baseSpeed = GameSettings.InitialSpeed;
                     break;
                 case 2: // High
                     baseSpeed = 100;

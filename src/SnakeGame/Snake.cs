@@ -38,7 +38,7 @@ namespace SnakeGame
             directionQueue = new Queue<Direction>();
             body = new List<Point>();
             // 初始化3格长的蛇
-            for (int i = 0; i < 3; i++)
+            for (int i = 0; i < GameSettings.InitialSnakeLength; i++)
             {
                 body.Add(new Point(startX - i, startY));
             }
@@ -277,7 +277,7 @@ namespace SnakeGame
             directionQueue.Clear(); // 清空方向队列
             // Rebuilds three cells leftward from the start point, heading Right, so the first move
             // goes away from the body.
-            for (int i = 0; i < 3; i++)
+            for (int i = 0; i < GameSettings.InitialSnakeLength; i++)
             {
                 body.Add(new Point(startX - i, startY));
             }
