@@ -19,7 +19,7 @@ namespace SnakeGame
         /// Stays false until the first start so the overlay button reads "Start" once and "Restart"
         /// after.
         /// </summary>
-        private bool gameStarted = false;  // 新增：标记游戏是否已开始
+        private bool gameStarted = false;  // 标记游戏是否已开始
         private BufferedGraphicsContext bufferedGraphicsContext;
         private BufferedGraphics bufferedGraphics;
         private Graphics panelGraphics;
@@ -70,7 +70,7 @@ namespace SnakeGame
                 ForeColor = Color.Gold,
                 TextAlign = ContentAlignment.MiddleCenter
             };
-            // 新增：简单模式复选框
+            // 简单模式复选框
             easyModeCheckBox = new CheckBox
             {
                 Text = "Easy Mode",
@@ -80,7 +80,7 @@ namespace SnakeGame
                 ForeColor = Color.Cyan,
                 Checked = false
             };
-            // 新增：速度标签
+            // 速度标签
             speedLabel = new Label
             {
                 Text = "Speed:",
@@ -89,7 +89,7 @@ namespace SnakeGame
                 Font = new Font("Arial", 10),
                 ForeColor = Color.White
             };
-            // 新增：速度选择下拉框
+            // 速度选择下拉框
             speedComboBox = new ComboBox
             {
                 Location = new System.Drawing.Point(195, 460), // 速度标签右侧
@@ -354,7 +354,7 @@ namespace SnakeGame
 
 
 
-        // 新增：简单模式复选框状态变化
+        // 简单模式复选框状态变化
         private void EasyModeCheckBox_CheckedChanged(object sender, EventArgs e)
         {
             // The mode applies from the next tick or key press; the running game and the score are
@@ -365,7 +365,7 @@ namespace SnakeGame
             // 确保窗口获得焦点以接收键盘事件
             this.Focus();
         }
-        // 新增：速度选择变化事件
+        // 速度选择变化事件
         private void SpeedComboBox_SelectedIndexChanged(object sender, EventArgs e)
         {
             UpdateGameSpeed();

@@ -66,7 +66,7 @@ namespace SnakeGame
                 }
             }
         }
-        // 新增：简单模式下的方向设置，允许任何方向（但不允许完全反向）
+        // 简单模式下的方向设置，允许任何方向（但不允许完全反向）
         public void SetDirectionEasyMode(Direction direction)
         {
             if (directionQueue.Count < 2)
