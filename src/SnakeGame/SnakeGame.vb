@@ -29,7 +29,6 @@ Public Class SnakeGame
     Dim highscore As Integer = 0
     Dim Spieler As String = ""
     Dim besterSpieler As String = ""
-    Dim numericcheck As Boolean
     Dim ZeitCandy As Integer = 0
     Dim countdown As Integer = 10
 
@@ -42,8 +41,7 @@ Public Class SnakeGame
         Spieler = txtNamen.Text
         ' Text that reads as a number is cleared completely, and an empty name leaves Start
         ' disabled.
-        numericcheck = IsNumeric(Spieler)
-        If numericcheck = True Then
+        If IsNumeric(Spieler) = True Then
             txtNamen.Clear()
             lblNamen.ForeColor = Color.Red
             cmdStart.Enabled = False
@@ -356,7 +354,7 @@ Public Class SnakeGame
     End Sub
     'Leerzeichen, Sonderzeichen & Zahlen abhaken
     Private Sub txtNamen_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtNamen.KeyPress
-        Dim index As String
+        Dim index As Integer
         index = Asc(e.KeyChar.ToString().ToLower())
         'eingegebenes Zahlen/Zeichen des precedenten Keys
         If index = 8 Then 'Rücktaste/Backspace
@@ -440,7 +438,7 @@ Public Class SnakeGame
     End Sub
     'Enterkey Control
     Private Sub SnakeGame_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress
-        Dim index As String
+        Dim index As Integer
         index = Asc(e.KeyChar.ToString().ToLower())
         ' On the game-over screen, Enter acts like the Ja button.
         If cmdJa.Visible = True And index = 13 Then
